@@ -519,7 +519,7 @@ Public Class RS232
             ' Values live under ProgramNameWhichUsesSerCom, in the section DeviceName & " - RS232
             ' Settings". Changing either name means earlier values are not found. If one value
             ' fails to convert, the values read before it stay applied.
-            HistoryDepthOfDataCommunication = CInt(GetSetting(ProgramNameWhichUsesSerCom, DeviceName & " - RS232 Settings", "HistoryDepth", CStr(HistoryDepthOfDataCommunication)))
+            HistoryDepthOfDataCommunication = CInt(GetSetting(ProgramNameWhichUsesSerCom, DeviceName & " - RS232 Settings", "HistoryDepthOfDataCommunication", CStr(HistoryDepthOfDataCommunication)))
             SingleSlaveAddressMode = CBool(GetSetting(ProgramNameWhichUsesSerCom, DeviceName & " - RS232 Settings", "UniqueSlaveAddressMode", CStr(SingleSlaveAddressMode)))
             DeviceWithInternalRS485Communication = CBool(GetSetting(ProgramNameWhichUsesSerCom, DeviceName & " - RS232 Settings", "DeviceWithInternalRS485Communication", CStr(DeviceWithInternalRS485Communication)))
             NumberOfDevices = CInt(GetSetting(ProgramNameWhichUsesSerCom, DeviceName & " - RS232 Settings", "NumberOfDevices", CStr(NumberOfDevices)))

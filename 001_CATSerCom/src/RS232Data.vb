@@ -352,7 +352,7 @@ Public Class RS232Data
     ''' </summary>
     Public Overloads Sub Show(instanceOfRS232 As RS232)
         RS232Instanz = instanceOfRS232
-        MyBase.Show()
+        MyBase.Show(instanceOfRS232)
 
         'Refresh the form
         Refresh()
