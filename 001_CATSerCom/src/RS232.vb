@@ -1719,7 +1719,7 @@ Public Class RS232
                 Thread.Sleep(10)
                 remaining -= 10
             End While
-            Thread.Sleep(remaining)
+            If Not Break Then Thread.Sleep(remaining)
         Else
             Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * 10000L
             System.Windows.Forms.Application.DoEvents()
@@ -1733,7 +1733,7 @@ Public Class RS232
 
     ''' <summary>
     ''' Without a form, or off the form's thread, this sleeps in 10 ms slices while more than 100 ms
-    ''' remain, so Break can cut it short. The last 100 ms or less is always slept. Example: 2000 ms
+    ''' remain, so Break can cut it short. The last 100 ms or less is slept unless Break is set. Example: 2000 ms
     ''' gives 190 slices and then 100 ms. On the form's thread it pumps messages about every 10 ms
     ''' until the deadline or Break. Pumping can run other handlers that call back into this
     ''' component. Thread.Sleep(-1) blocks indefinitely, and other negative values throw.
@@ -1746,7 +1746,7 @@ Public Class RS232
                 Thread.Sleep(10)
                 remaining -= 10
             End While
-            Thread.Sleep(remaining)
+            If Not Break Then Thread.Sleep(remaining)
         ElseIf milliseconds <= 1 Then
             System.Windows.Forms.Application.DoEvents()
             Thread.Sleep(1)
