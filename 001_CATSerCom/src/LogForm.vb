@@ -122,10 +122,10 @@ Public Partial Class LogForm
     <System.ComponentModel.Browsable(False)> _
     Public Property isAutoInsertDateTime() As Boolean
         Get
-                Return LogFormXmlHelperClass1.IsAutoResetTime
+                Return LogFormXmlHelperClass1.IsAutoInsertDateTime
             End Get
             Set(ByVal Value As Boolean)
-                LogFormXmlHelperClass1.IsAutoResetTime = Value
+                LogFormXmlHelperClass1.IsAutoInsertDateTime = Value
             End Set
         End Property
 

@@ -145,11 +145,11 @@ Public Class RS232Data
             antwort = GetTimeFormats() & "Reading: " & antwort & vbCrLf
 
             'calc answertime
-            answerTimeMax = CInt(CDbl(timeDifference.Replace(".", ",")) * 1000)
+            answerTimeMax = CInt(CDbl(timeDifference) * 1000)
 
-            ' answerTimeMax is the reply time in milliseconds. A timeDifference of "0.125" seconds
-            ' becomes 125 where the decimal separator is a comma. The update is skipped once
-            ' Dispose has set disposingActive.
+            ' answerTimeMax is the reply time in milliseconds. timeDifference is read in the
+            ' current culture, which Format wrote it in, so "0.125" seconds becomes 125. The
+            ' update is skipped once Dispose has set disposingActive.
             If Not disposingActive Then Me.BeginInvoke(answerFromCOM1, antwort, Drawing.Color.Red, answerTimeMax)
         End If
     End Sub

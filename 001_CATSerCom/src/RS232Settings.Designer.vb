@@ -86,7 +86,6 @@ Partial Class RS232Settings
         '
         Me.btnSaveAndClose.BackColor = System.Drawing.SystemColors.Control
         Me.btnSaveAndClose.Cursor = System.Windows.Forms.Cursors.Default
-        Me.btnSaveAndClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnSaveAndClose.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnSaveAndClose.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSaveAndClose.ForeColor = System.Drawing.SystemColors.ControlText
@@ -103,7 +102,6 @@ Partial Class RS232Settings
         '
         Me.btnSaveAndClose2.BackColor = System.Drawing.SystemColors.Control
         Me.btnSaveAndClose2.Cursor = System.Windows.Forms.Cursors.Default
-        Me.btnSaveAndClose2.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnSaveAndClose2.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnSaveAndClose2.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSaveAndClose2.ForeColor = System.Drawing.SystemColors.ControlText

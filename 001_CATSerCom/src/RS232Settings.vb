@@ -262,8 +262,9 @@ Public Class RS232Settings
     End Sub
 
     ''' <summary>
-    ''' The save buttons have DialogResult Cancel in the Designer, so the result does not tell save
-    ''' from cancel. The actual saving happens in the Closing handler.
+    ''' The save buttons set no DialogResult, so they don't close the form before this handler marks
+    ''' the changes; Close gives the result Cancel, so the result does not tell save from cancel.
+    ''' The actual saving happens in the Closing handler.
     ''' </summary>
     Public Sub Close_Button_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnSaveAndClose.Click, btnSaveAndClose2.Click
         saveChanges = True
