@@ -32,8 +32,7 @@ Public Class LoggingTests
             AnswerMessageBox("Yes", questions)
             WhenShown(Function(f) f.Text = "Save As", Sub(dialog)
                                                           AnswerMessageBox("Yes", questions)
-                                                          dialog.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = secondFile
-                                                          Click(dialog, "Save")
+                                                          SaveAs(dialog, secondFile)
                                                       End Sub)
             Menu(window, "File", "New").PerformClick()
             CheckAnswers()
@@ -66,8 +65,7 @@ Public Class LoggingTests
             For Each answer As String In {"Yes", "No"}
                 WhenShown(Function(f) f.Text = "Save As", Sub(dialog)
                                                               AnswerMessageBox(answer, messages)
-                                                              dialog.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                                              Click(dialog, "Save")
+                                                              SaveAs(dialog, file)
                                                               AnswerMessageBox("OK", messages)
                                                           End Sub)
                 Menu(window, "File", "Save As...").PerformClick()
@@ -90,9 +88,9 @@ Public Class LoggingTests
             CheckAnswers()
             ' Mono opens the preview and says it has no printer; the preview is closed after that.
             Dim preview As PrintPreviewDialog = Nothing
-            WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+            WhenShown(AddressOf IsMessageBox,
                       Sub(box)
-                          messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                          messages.Add(MessageText(box))
                           Click(box, "OK")
                           WhenShown(Function(f) TypeOf f Is PrintPreviewDialog, Sub(dialog)
                                                                                     preview = CType(dialog, PrintPreviewDialog)

@@ -66,23 +66,41 @@ Friend Module Windows
     ''' Answers the next message box with the button of that text, and hands its text to seen.
     ''' </summary>
     Friend Sub AnswerMessageBox(ByVal button As String, Optional ByVal seen As List(Of String) = Nothing)
-        WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+        WhenShown(AddressOf IsMessageBox,
                   Sub(box)
-                      If seen IsNot Nothing Then seen.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+                      If seen IsNot Nothing Then seen.Add(MessageText(box))
                       Click(box, button)
                   End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Mono's message box, once it has placed its buttons.
+    ''' </summary>
+    Friend Function IsMessageBox(ByVal form As Form) As Boolean
+        Return form.GetType().Name = "MessageBoxForm" AndAlso form.Controls.OfType(Of Button)().Any()
+    End Function
+
+    ''' <summary>
+    ''' The text Mono's message box shows.
+    ''' </summary>
+    Friend Function MessageText(ByVal box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+    End Function
 
     ''' <summary>
     ''' Answers the next save file dialog by typing this file name and clicking Save.
     ''' </summary>
     Friend Sub AnswerSaveFileDialog(ByVal fileName As String)
         WhenShown(Function(f) f.Text = "Save As",
-                  Sub(dialog)
-                      Dim fileNameBox As ComboBox = dialog.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                      fileNameBox.Text = fileName
-                      Click(dialog, "Save")
-                  End Sub)
+                  Sub(dialog) SaveAs(dialog, fileName))
+    End Sub
+
+    ''' <summary>
+    ''' Types the file name into a save file dialog and clicks Save.
+    ''' </summary>
+    Friend Sub SaveAs(ByVal dialog As Form, ByVal fileName As String)
+        dialog.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+        Click(dialog, "Save")
     End Sub
 
     Friend Sub Click(ByVal form As Control, ByVal buttonText As String)
