@@ -1735,8 +1735,8 @@ Public Class RS232
     ''' Without a form, or off the form's thread, this sleeps in 10 ms slices while more than 100 ms
     ''' remain, so Break can cut it short. The last 100 ms or less is slept unless Break is set.
     ''' Example: 2000 ms gives 190 slices and then 100 ms. On the form's thread it pumps messages
-    ''' about every 10 ms until the deadline or Break. Pumping can run other handlers that call back into this
-    ''' component. Thread.Sleep(-1) blocks indefinitely, and other negative values throw.
+    ''' about every 10 ms until the deadline or Break. Pumping can run other handlers that call back
+    ''' into this component. Thread.Sleep(-1) blocks indefinitely, and other negative values throw.
     ''' </summary>
     Public Sub Delay(ByVal milliseconds As Integer)
         Dim remaining As Integer
