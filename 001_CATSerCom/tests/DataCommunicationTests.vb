@@ -6,7 +6,7 @@ Public Class DataCommunicationTests
 
     Private Shared Function Connect(Optional ByVal program As String = Nothing) As RS232
         Dim rs232 As RS232 = Devices.Connect(TwoDevices, 3, 2)
-        rs232.InitializeOnlySettings(If(program, "SerCom tests " & Guid.NewGuid().ToString("N")), "Diff15")
+        rs232.InitializeOnlySettings(If(program, Devices.NewProgramName()), "Diff15")
         Return rs232
     End Function
 
@@ -95,7 +95,8 @@ Public Class DataCommunicationTests
             Pump()
             Assert.StartsWith("************************", log.Text)
             Menu(window, "Options", "Auto Insert Date/Time header").PerformClick()
-            DataCommunicationClear(rs232)
+            rs232.DataCommunicationClear()
+            Assert.Equal("", log.Text)
             rs232.SendCmdAndGetHS_All("1,XYZ")
             Pump()
             Assert.StartsWith("Sending: 1,XYZ", log.Text)
@@ -120,14 +121,9 @@ Public Class DataCommunicationTests
         End Using
     End Sub
 
-    Private Shared Sub DataCommunicationClear(ByVal rs232 As RS232)
-        rs232.DataCommunicationClear()
-        Assert.Equal("", LogOf(rs232.RS232DataForm).Text)
-    End Sub
-
     <Fact>
     Public Sub SizePlaceAndOptionsAreSavedOnClosingAndReadBack()
-        Dim program As String = "SerCom tests " & Guid.NewGuid().ToString("N")
+        Dim program As String = Devices.NewProgramName()
         Dim xmlFile As String = RS232.GetAssemblyPath(New RS232XmlHelperClass()) & "RS232DataSettings.xml"
         Try
             Using rs232 As RS232 = Connect(program)
@@ -159,7 +155,7 @@ Public Class DataCommunicationTests
 
     <Fact>
     Public Sub TheHistoryDepthDialogSetsAndSavesTheDepth()
-        Dim program As String = "SerCom tests " & Guid.NewGuid().ToString("N")
+        Dim program As String = Devices.NewProgramName()
         Using rs232 As RS232 = Connect(program)
             rs232.DataCommunicationShow()
             Dim window As RS232Data = rs232.RS232DataForm

@@ -17,6 +17,13 @@ Friend Module Devices
         Return rs232
     End Function
 
+    ''' <summary>
+    ''' A program name of its own, so that the registry keys of one test meet no other test's.
+    ''' </summary>
+    Friend Function NewProgramName() As String
+        Return "SerCom tests " & Guid.NewGuid().ToString("N")
+    End Function
+
     Friend Function ErrorNumber(ByVal offset As Integer) As Integer
         Return RS232Exception.RS232ExceptionStartErrorNo + offset
     End Function

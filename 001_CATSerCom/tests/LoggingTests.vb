@@ -4,7 +4,7 @@ Public Class LoggingTests
 
     Private Shared Function OpenWindow() As RS232
         Dim rs232 As RS232 = Devices.Connect("COM3,9600,1,Diff15", 3)
-        rs232.InitializeOnlySettings("SerCom tests " & Guid.NewGuid().ToString("N"), "Diff15")
+        rs232.InitializeOnlySettings(Devices.NewProgramName(), "Diff15")
         rs232.DataCommunicationShow()
         Return rs232
     End Function

@@ -55,7 +55,7 @@ Public Class SettingsAndPortTests
 
     <Fact>
     Public Sub RegistrySettingsComeBackWithTheHistoryDepth()
-        Dim program As String = "SerCom tests " & Guid.NewGuid().ToString("N")
+        Dim program As String = Devices.NewProgramName()
         Using rs232 As New RS232()
             rs232.InitializeOnlySettings(program, "Diff15")
             rs232.HistoryDepthOfDataCommunication = 345

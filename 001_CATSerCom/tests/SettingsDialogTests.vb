@@ -2,10 +2,6 @@ Imports CAT.SerCom
 
 Public Class SettingsDialogTests
 
-    Private Shared Function Checked(ByVal dialog As Form, ByVal name As String) As Boolean
-        Return Find(Of RadioButton)(dialog, name).Checked
-    End Function
-
     Private Shared Sub AnswerTimeOutSettings(ByVal numberOfDevices As Integer, ByVal unique As Boolean)
         WhenShown(Function(f) f.GetType().Name = "RS232TimeOutSettings",
                   Sub(dialog)
@@ -62,7 +58,7 @@ Public Class SettingsDialogTests
 
     <Fact>
     Public Sub AutoDetectFindsTheDeviceAndStopEndsTheWalk()
-        Dim program As String = "SerCom tests " & Guid.NewGuid().ToString("N")
+        Dim program As String = Devices.NewProgramName()
         Using host As New Form(), rs232 As RS232 = Devices.Connect("COM3,4800,1,Diff15", 3)
             host.Show()
             rs232.ExternalForm = host
@@ -78,7 +74,7 @@ Public Class SettingsDialogTests
                           stopped = Find(Of Label)(dialog, "statusBox").Text
                           autoDetect.PerformClick()
                           found = Find(Of Label)(dialog, "statusBox").Text
-                          foundRate = Checked(dialog, "Baud2")
+                          foundRate = Find(Of RadioButton)(dialog, "Baud2").Checked
                           Find(Of ComboBox)(dialog, "cmbSlaveAddresses").SelectedIndex = 1
                           Find(Of Button)(dialog, "btnSaveAndClose2").PerformClick()
                       End Sub)
@@ -98,7 +94,7 @@ Public Class SettingsDialogTests
 
     <Fact>
     Public Sub CancelReadsTheSavedValuesBack()
-        Dim program As String = "SerCom tests " & Guid.NewGuid().ToString("N")
+        Dim program As String = Devices.NewProgramName()
         Using rs232 As RS232 = Devices.Connect("COM3,9600,1,Diff15", 3)
             rs232.InitializeOnlySettings(program, "Diff15")
             Dim status As String = Nothing
