@@ -70,8 +70,8 @@ Public Class RS232Data
         ' check drops them instead of touching the log or RS232Instanz.
         If Not (isDisposing Or Not LogDataHandlerAdded) Then
             ' Cursor an das Ende setzen und anhängen
-            txtLog.DeselectAll()
-            ' The colour is set after deselecting so that it applies to the appended text. The
+            txtLog.Select(txtLog.TextLength, 0)
+            ' The colour is set at the end so that it applies to the appended text. The
             ' colour also selects the statistics branch below.
             txtLog.SelectionColor = color
             txtLog.AppendText(data)

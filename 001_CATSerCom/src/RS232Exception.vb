@@ -143,7 +143,7 @@ Public Class RS232Exception
     Private Const DifferentTypeOfDeviceAtSameSlaveAddressErrorNr As Integer = RS232ExceptionStartErrorNo + 5
 
     Public Sub New()
-      MyBase.New()
+      MyBase.New(DifferentTypeOfDeviceAtSameSlaveAddressText)
       Me.HResult = DifferentTypeOfDeviceAtSameSlaveAddressErrorNr
     End Sub
   End Class

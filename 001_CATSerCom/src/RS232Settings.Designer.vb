@@ -152,7 +152,6 @@ Partial Class RS232Settings
         '
         'cmbSlaveAddressesAndNames
         '
-        Me.cmbSlaveAddressesAndNames.ItemHeight = 13
         Me.cmbSlaveAddressesAndNames.Location = New System.Drawing.Point(35, 16)
         Me.cmbSlaveAddressesAndNames.Name = "cmbSlaveAddressesAndNames"
         Me.cmbSlaveAddressesAndNames.Size = New System.Drawing.Size(100, 21)

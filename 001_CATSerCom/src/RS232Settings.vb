@@ -185,7 +185,7 @@ Public Class RS232Settings
             Else
                 Try
                     ' Do not read from file again if file does not exist
-                    RS232Instanz.ReadRS232SettingsFromXML()
+                    If RS232Instanz.CheckIfRS232SettingsXMLFileExists Then RS232Instanz.ReadRS232SettingsFromXML()
                 Catch ex As RS232Exception.GeneralApplicationException
                     'File not found exception
                 End Try

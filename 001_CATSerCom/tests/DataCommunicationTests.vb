@@ -24,13 +24,16 @@ Public Class DataCommunicationTests
             rs232.DataCommunicationShow()
             Dim window As RS232Data = rs232.RS232DataForm
             rs232.SendCmdAndGetHS_All("0,RTY,1")
+            Pump()
+            ' The user clicks into the text; what is sent next is still green.
+            Dim log As RichTextBox = LogOf(window)
+            log.Select(log.Text.IndexOf("Reading"), 0)
             rs232.DoReadChar = True
             rs232.SendRawData(65)
             Pump()
-            Dim log As RichTextBox = LogOf(window)
             Assert.Contains("Date: ", log.Text)
             Assert.Contains("Sending: 0,RTY,1" & vbCrLf & "Reading: 0,RTY,1" & vbCrLf & "Reading: 1,RTY,OK,Diff15" & vbCrLf & "Reading: 2,RTY,OK,Diff15" & vbCrLf & "Sending: 65" & vbCrLf & "A", log.Text)
-            For Each shown As KeyValuePair(Of String, Color) In {New KeyValuePair(Of String, Color)("Sending", Color.Green), New KeyValuePair(Of String, Color)("Reading", Color.Red), New KeyValuePair(Of String, Color)(vbLf & "A", Color.Blue)}
+            For Each shown As KeyValuePair(Of String, Color) In {New KeyValuePair(Of String, Color)("Sending: 65", Color.Green), New KeyValuePair(Of String, Color)("Reading", Color.Red), New KeyValuePair(Of String, Color)(vbLf & "A", Color.Blue)}
                 log.Select(log.Text.IndexOf(shown.Key) + shown.Key.Length - 1, 1)
                 Assert.Equal(shown.Value.ToArgb(), log.SelectionColor.ToArgb())
             Next

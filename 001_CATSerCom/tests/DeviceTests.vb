@@ -53,7 +53,8 @@ Public Class DeviceTests
             Assert.Equal(Devices.ErrorNumber(4), atZero.HResult)
         End Using
         Using rs232 As RS232 = Devices.Connect("COM3,9600,1,Diff15;COM3,9600,1,Scale", 3, 2)
-            Assert.Throws(Of RS232Exception.DifferentTypeOfDeviceAtSameSlaveAddressException)(Function() rs232.LookForDevice("Diff15", 1))
+            Dim atSame As Exception = Assert.Throws(Of RS232Exception.DifferentTypeOfDeviceAtSameSlaveAddressException)(Function() rs232.LookForDevice("Diff15", 1))
+            Assert.Equal("Another different type of device is connected at the same slave address.", atSame.Message)
             rs232.ThrowRS232Exceptions = False
             Assert.Equal(1, rs232.LookForDevice("Diff15", 1))
         End Using

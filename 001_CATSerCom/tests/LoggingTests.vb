@@ -63,10 +63,15 @@ Public Class LoggingTests
             Pump()
             Dim messages As New List(Of String)()
             For Each answer As String In {"Yes", "No"}
+                ' The append question is answered first; only then does the next box wait for its answer.
                 WhenShown(Function(f) f.Text = "Save As", Sub(dialog)
-                                                              AnswerMessageBox(answer, messages)
+                                                              WhenShown(AddressOf IsMessageBox,
+                                                                        Sub(box)
+                                                                            messages.Add(MessageText(box))
+                                                                            Click(box, answer)
+                                                                            AnswerMessageBox("OK", messages)
+                                                                        End Sub)
                                                               SaveAs(dialog, file)
-                                                              AnswerMessageBox("OK", messages)
                                                           End Sub)
                 Menu(window, "File", "Save As...").PerformClick()
                 CheckAnswers()

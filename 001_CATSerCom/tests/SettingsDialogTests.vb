@@ -108,6 +108,10 @@ Public Class SettingsDialogTests
             CheckAnswers()
             Assert.Equal("Error: Device not found on COM3, at 1200 baud", status)
             Assert.Equal(RS232.BaudRateValue.Baud_9600, rs232.COMBaudRate)
+            ' In XML mode with no saved file yet, Cancel has nothing to read back.
+            WhenShown(Function(f) TypeOf f Is RS232Settings, Sub(dialog) Find(Of Button)(dialog, "btnCancel").PerformClick())
+            rs232.SettingsShowDialog("", "", program, False, True, False, True)
+            CheckAnswers()
         End Using
     End Sub
 

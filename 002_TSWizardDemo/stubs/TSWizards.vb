@@ -57,10 +57,6 @@ Namespace Global.TSWizards
             RaiseEvent ShowStep(Me, New ShowStepEventArgs())
         End Sub
 
-        Friend Sub Reset()
-            RaiseEvent ResetStep(Me, EventArgs.Empty)
-        End Sub
-
         Friend Sub Finish()
             OnFinish()
         End Sub
@@ -80,7 +76,6 @@ Namespace Global.TSWizards
         Public ReadOnly BackButton As New Button()
         Public ReadOnly NextButton As New Button()
         Public ReadOnly FinishButton As New Button()
-        Public ReadOnly CancelWizardButton As New Button()
 
         Public Sub New()
             Text = "Wizard"
@@ -90,16 +85,14 @@ Namespace Global.TSWizards
             titleLabel.Font = New Font(Font.FontFamily, 11, FontStyle.Bold)
             stepPanel.SetBounds(8, 36, 416, 312)
             Dim x As Integer = 96
-            For Each button As Button In New Button() {BackButton, NextButton, FinishButton, CancelWizardButton}
+            For Each button As Button In New Button() {BackButton, NextButton, FinishButton}
                 button.SetBounds(x, 360, 75, 28)
                 x += 82
             Next
             BackButton.Text = "< Back"
             NextButton.Text = "Next >"
             FinishButton.Text = "Finish"
-            CancelWizardButton.Text = "Cancel"
-            CancelWizardButton.DialogResult = DialogResult.Cancel
-            Controls.AddRange(New Control() {titleLabel, stepPanel, BackButton, NextButton, FinishButton, CancelWizardButton})
+            Controls.AddRange(New Control() {titleLabel, stepPanel, BackButton, NextButton, FinishButton})
             AddHandler BackButton.Click, Sub() MoveTo(CurrentStep.PreviousStep)
             AddHandler NextButton.Click, Sub() MoveTo(CurrentStep.NextStep)
             AddHandler FinishButton.Click, AddressOf FinishWizard
@@ -120,7 +113,7 @@ Namespace Global.TSWizards
             Return steps(name)
         End Function
 
-        Public Sub MoveTo(ByVal name As String)
+        Private Sub MoveTo(ByVal name As String)
             If Not steps.ContainsKey(name) Then Return
             If CurrentStep IsNot Nothing Then CurrentStep.Visible = False
             CurrentStep = steps(name)

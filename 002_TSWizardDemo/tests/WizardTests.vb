@@ -8,11 +8,9 @@ Public Class WizardTests
 
     <Fact>
     Public Sub Step5ConfirmsWhatStep2NameTook()
-        Dim wizard As New TSWizards.BaseWizard()
-        Dim nameStep As New Step2Name()
-        Dim confirmStep As New Step5()
-        wizard.AddStep("Step2Name", nameStep)
-        wizard.AddStep("Step5", confirmStep)
+        Dim wizard As TSWizards.BaseWizard = Program.CreateWizard()
+        Dim nameStep As Step2Name = CType(wizard.GetStep("Step2Name"), Step2Name)
+        Dim confirmStep As Step5 = CType(wizard.GetStep("Step5"), Step5)
         wizard.Show()
         Type(nameStep, "txtLastName", "Doe")
         Type(nameStep, "txtFirstName", "Jane")
