@@ -63,14 +63,8 @@ Public Class LoggingTests
             Pump()
             Dim messages As New List(Of String)()
             For Each answer As String In {"Yes", "No"}
-                ' The append question is answered first; only then does the next box wait for its answer.
                 WhenShown(Function(f) f.Text = "Save As", Sub(dialog)
-                                                              WhenShown(AddressOf IsMessageBox,
-                                                                        Sub(box)
-                                                                            messages.Add(MessageText(box))
-                                                                            Click(box, answer)
-                                                                            AnswerMessageBox("OK", messages)
-                                                                        End Sub)
+                                                              AnswerMessageBox(answer, messages, Sub() AnswerMessageBox("OK", messages))
                                                               SaveAs(dialog, file)
                                                           End Sub)
                 Menu(window, "File", "Save As...").PerformClick()
@@ -93,15 +87,11 @@ Public Class LoggingTests
             CheckAnswers()
             ' Mono opens the preview and says it has no printer; the preview is closed after that.
             Dim preview As PrintPreviewDialog = Nothing
-            WhenShown(AddressOf IsMessageBox,
-                      Sub(box)
-                          messages.Add(MessageText(box))
-                          Click(box, "OK")
-                          WhenShown(Function(f) TypeOf f Is PrintPreviewDialog, Sub(dialog)
-                                                                                    preview = CType(dialog, PrintPreviewDialog)
-                                                                                    dialog.Close()
-                                                                                End Sub)
-                      End Sub)
+            AnswerMessageBox("OK", messages,
+                             Sub() WhenShown(Function(f) TypeOf f Is PrintPreviewDialog, Sub(dialog)
+                                                                                             preview = CType(dialog, PrintPreviewDialog)
+                                                                                             dialog.Close()
+                                                                                         End Sub))
             Menu(window, "File", "Print preview").PerformClick()
             CheckAnswers()
             Assert.NotNull(preview.Document)

@@ -64,12 +64,14 @@ Friend Module Windows
 
     ''' <summary>
     ''' Answers the next message box with the button of that text, and hands its text to seen.
+    ''' andThen runs once it is answered, so the answer to the dialog after it waits until then.
     ''' </summary>
-    Friend Sub AnswerMessageBox(ByVal button As String, Optional ByVal seen As List(Of String) = Nothing)
+    Friend Sub AnswerMessageBox(ByVal button As String, Optional ByVal seen As List(Of String) = Nothing, Optional ByVal andThen As Action = Nothing)
         WhenShown(AddressOf IsMessageBox,
                   Sub(box)
                       If seen IsNot Nothing Then seen.Add(MessageText(box))
                       Click(box, button)
+                      If andThen IsNot Nothing Then andThen()
                   End Sub)
     End Sub
 
