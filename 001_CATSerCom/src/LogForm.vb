@@ -735,7 +735,9 @@ Public Partial Class LogForm
                         AppendToFile = True
                     Else
                         ' If user doesn't want to append data to file, toggle AppendToFile Boolean to False
+                        ' and empty the file, since logging only ever appends to it
                         AppendToFile = False
+                        System.IO.File.WriteAllText(fileNameToSave, "")
                     End If
                 End If
                 Return System.Windows.Forms.DialogResult.OK

@@ -118,10 +118,11 @@ Public Class RS232
     Friend queueRDY(255) As Queue
     ''' <summary>
     ''' queueAux holds single tunneled characters, queueStd holds whole lines, and queueChar holds
-    ''' raw bytes.
+    ''' raw bytes. queueAux and queueStd are synchronized, because readers dequeue while the port's
+    ''' thread enqueues; each call locks the same SyncRoot as the SyncLock blocks below.
     ''' </summary>
-    Friend queueAux As New Queue()
-    Friend queueStd As New Queue()
+    Friend queueAux As Queue = Queue.Synchronized(New Queue())
+    Friend queueStd As Queue = Queue.Synchronized(New Queue())
     Friend queueChar As New Queue()
 
     Friend _lastCommand As String
@@ -1564,7 +1565,7 @@ Public Class RS232
     Public Sub UpdateAuxBaudRate()
         Dim baudRateCode As Integer
         ' The flag is cleared before sending, so a failed send is not repeated by a later call
-        ' unless AuxBaudRate changes again. Codes 0 to 6 follow the rates from 1200 up to 57600.
+        ' unless AuxBaudRate changes again. Codes 0 to 7 follow the rates from 1200 up to 115200.
         If auxBaudRateChanged Then
             auxBaudRateChanged = False
             Select Case _RS232XmlHelperClass.AuxBaudRate
@@ -1583,6 +1584,7 @@ Public Class RS232
                 Case BaudRateValue.Baud__57600
                     baudRateCode = 6
                 Case BaudRateValue.Baud___115200
+                    baudRateCode = 7
             End Select
             ' WCB goes directly to SlaveAddress and is not tunneled.
             SendCmdAndGetHS_Exception(CStr(SlaveAddress) & ",WCB," & CStr(baudRateCode), False, 1)
@@ -1826,7 +1828,7 @@ Public Class RS232
             RS232Settings1.Dispose()
             RS232Settings1 = Nothing
             RS232Settings1 = New RS232Settings()
-            SettingsShowDialog(deviceName, deviceNameShort, programNameWhichUsesSerCom, readWriteRS232SettingsWithRegistryInsteadOfXML, doReadWriteSettings, doCheckDeviceCommunication, simpleView)
+            RS232Settings1.ShowDialog(Me, deviceName, deviceNameShort, programNameWhichUsesSerCom, readWriteRS232SettingsWithRegistryInsteadOfXML, doReadWriteSettings, doCheckDeviceCommunication, simpleView)
         End If
     End Sub
 

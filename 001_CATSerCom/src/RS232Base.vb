@@ -203,15 +203,18 @@ Class RS232Base
       '
       Try
         ' Reading this property opens the port. On a port that is already open, SerialPort.Open
-        ' throws InvalidOperationException, so a second read returns False while IsOpen stays
-        ' True. Access denied by another program is not caught here.
+        ' throws InvalidOperationException, so a second read returns IsOpen, which is True.
+        ' Access denied, as when another program holds the port, returns False.
         MyBase.Open()
         Return (IsOpen)
 
       Catch Fails As InvalidOperationException
-        Return (False)
+        Return (IsOpen)
 
       Catch e As System.IO.IOException
+        Return (False)
+
+      Catch e As UnauthorizedAccessException
         Return (False)
       End Try
     End Get

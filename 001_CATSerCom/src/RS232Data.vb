@@ -252,6 +252,8 @@ Public Class RS232Data
                 mnuOptionsTimeFormatsDuration.Checked = showLoggingTime
                 MenuAutoResetTime.Checked = isAutoResetTime
                 mnuAutoInsertDateTime.Checked = isAutoInsertDateTime
+                ' With XML saving switched off, the max answer times were saved to the registry.
+                If Not MenuSaveSettingsAsXML.Checked Then LoadMaxAnswerTime()
             Else
                 'Settings file does not exist - load from registry
                 LoadMaxAnswerTime()

@@ -176,10 +176,11 @@ Public Class RS232Settings
         btnSaveAndClose2.Enabled = False
 
         ' TestCOMAtSettings writes port and rate into RS232Instanz while the user tries settings.
-        ' Without saving, the stored settings are read back so those test values are dropped.
+        ' Without saving, the stored settings are read back so those test values are dropped,
+        ' unless the caller asked that no settings be read or written.
         If saveChanges = True Then
             SaveChangesToXmlOrRegistry()
-        Else
+        ElseIf _doReadWriteSettings Then
             If _readWriteRS232SettingsWithRegistryInsteadOfXML Then
                 RS232Instanz.ReadRS232SettingsFromRegistry()
             Else
@@ -196,6 +197,7 @@ Public Class RS232Settings
 
     ''' <summary>
     ''' Save changes to xml file or registry according to value of public variable _readWriteRS232SettingsWithRegistryInsteadOfXML.
+    ''' With doReadWriteSettings False the values are only applied to RS232Instanz.
     ''' </summary>
     Private Sub SaveChangesToXmlOrRegistry()
         ' If no port button is checked, COMPort keeps its value. The same holds for the rate.
@@ -217,9 +219,9 @@ Public Class RS232Settings
         ' Used only in simple view. The text must be a number, otherwise CInt throws.
         If cmbSlaveAddresses.Visible Then RS232Instanz.SlaveAddress = CInt(cmbSlaveAddresses.Text)
 
-        If _readWriteRS232SettingsWithRegistryInsteadOfXML Then
+        If _doReadWriteSettings AndAlso _readWriteRS232SettingsWithRegistryInsteadOfXML Then
             RS232Instanz.WriteRS232SettingsIntoRegistry()
-        Else
+        ElseIf _doReadWriteSettings Then
             RS232Instanz.WriteRS232SettingsIntoXML()
         End If
 
@@ -486,6 +488,8 @@ Public Class RS232Settings
         autodetectLaeuft = True
         ' Emptied so the item count below reflects only devices listed during this run.
         cmbSlaveAddressesAndNames.Items.Clear()
+        ' Unchecked so that checking it below fires a test even when the lowest rate was checked.
+        Baud0.Checked = False
 
         While portnumber < My.Computer.Ports.SerialPortNames.Count And autodetectStop = False And geraetGefunden = False
             comport = CInt(My.Computer.Ports.SerialPortNames.Item(portnumber).Remove(0, 3))

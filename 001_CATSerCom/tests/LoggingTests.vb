@@ -27,20 +27,23 @@ Public Class LoggingTests
             Pump()
             Assert.Contains("Sending: 1,RTY,1" & vbCrLf & "Reading: 1,RTY,1" & vbCrLf & "Reading: 1,RTY,OK,Diff15", File.ReadAllText(firstFile))
 
+            ' The second file exists, and the user chooses to overwrite it.
             Dim secondFile As String = NewLogFile()
+            File.WriteAllText(secondFile, "earlier" & Environment.NewLine)
             Dim questions As New List(Of String)()
             AnswerMessageBox("Yes", questions)
             WhenShown(Function(f) f.Text = "Save As", Sub(dialog)
-                                                          AnswerMessageBox("Yes", questions)
+                                                          AnswerMessageBox("No", questions, Sub() AnswerMessageBox("Yes", questions))
                                                           SaveAs(dialog, secondFile)
                                                       End Sub)
             Menu(window, "File", "New").PerformClick()
             CheckAnswers()
-            Assert.Equal(New String() {"You have to stop logging first.Do you want to stop logging?", "Do you want to continue logging in the new file?"}, questions)
+            Assert.Equal(New String() {"You have to stop logging first.Do you want to stop logging?", "Do you want to append the log to the log-file?", "Do you want to continue logging in the new file?"}, questions)
             Assert.True(window.IsLogging)
             rs232.SendCmdAndGetHS_All("1,XYZ")
             Pump()
             Assert.Contains("Reading: 1,XYZ,UC", File.ReadAllText(secondFile))
+            Assert.DoesNotContain("earlier", File.ReadAllText(secondFile))
             Assert.DoesNotContain("XYZ", File.ReadAllText(firstFile))
 
             ' The toolbar's Log button switches logging off again.

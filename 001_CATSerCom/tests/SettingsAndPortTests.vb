@@ -75,8 +75,8 @@ Public Class SettingsAndPortTests
     Public Sub APortInUseIsReportedUntilItsOwnerChangesPort()
         Using owner As RS232 = Devices.Connect(TwoDevices, 3), other As RS232 = Devices.Connect(TwoDevices, 3)
             Assert.True(owner.OpenCOMPort())
-            Dim inUse As Exception = Assert.Throws(Of RS232Exception.GeneralCommunicationException)(Function() other.OpenCOMPort())
-            Assert.Equal(Devices.ErrorNumber(6), inUse.HResult)
+            Dim inUse As Exception = Assert.Throws(Of RS232Exception.ComPortInUseException)(Function() other.OpenCOMPort())
+            Assert.Equal(Devices.ErrorNumber(11), inUse.HResult)
             owner.COMPort = 4
             Assert.True(other.OpenCOMPort())
             other.CloseCOMPort()

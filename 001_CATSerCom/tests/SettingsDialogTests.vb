@@ -93,6 +93,23 @@ Public Class SettingsDialogTests
     End Sub
 
     <Fact>
+    Public Sub AutoDetectTestsTheRateThatIsAlreadyChecked()
+        Using rs232 As RS232 = Devices.Connect("COM3,1200,1,Diff15", 3)
+            rs232.COMBaudRate = RS232.BaudRateValue.Baud_1200
+            Dim status As String = Nothing
+            WhenShown(Function(f) TypeOf f Is RS232Settings,
+                      Sub(dialog)
+                          Find(Of Button)(dialog, "btnAutoDetectOrStop").PerformClick()
+                          status = Find(Of Label)(dialog, "statusBox").Text
+                          Find(Of Button)(dialog, "btnCancel").PerformClick()
+                      End Sub)
+            rs232.SettingsShowDialog("Diff15", "Diff15", Devices.NewProgramName(), True, False, True, True)
+            CheckAnswers()
+            Assert.Equal("Success!" & vbNewLine & "Device 'Diff15' found on COM3, at 1200 baud", status)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CancelReadsTheSavedValuesBack()
         Dim program As String = Devices.NewProgramName()
         Using rs232 As RS232 = Devices.Connect("COM3,9600,1,Diff15", 3)
@@ -112,6 +129,51 @@ Public Class SettingsDialogTests
             WhenShown(Function(f) TypeOf f Is RS232Settings, Sub(dialog) Find(Of Button)(dialog, "btnCancel").PerformClick())
             rs232.SettingsShowDialog("", "", program, False, True, False, True)
             CheckAnswers()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WithoutReadWriteSettingsTheDialogNeitherStoresNorReadsBack()
+        Dim program As String = Devices.NewProgramName()
+        Using rs232 As RS232 = Devices.Connect("COM3,9600,1,Diff15", 3)
+            rs232.InitializeOnlySettings(program, "Diff15")
+            ' The caller's own rate, which is not stored, stays after Cancel.
+            rs232.COMBaudRate = RS232.BaudRateValue.Baud_4800
+            WhenShown(Function(f) TypeOf f Is RS232Settings, Sub(dialog) Find(Of Button)(dialog, "btnCancel").PerformClick())
+            rs232.SettingsShowDialog("", "", program, True, False, False, True)
+            CheckAnswers()
+            Assert.Equal(RS232.BaudRateValue.Baud_4800, rs232.COMBaudRate)
+            WhenShown(Function(f) TypeOf f Is RS232Settings,
+                      Sub(dialog)
+                          Find(Of RadioButton)(dialog, "Baud0").PerformClick()
+                          Find(Of Button)(dialog, "btnSaveAndClose2").PerformClick()
+                      End Sub)
+            rs232.SettingsShowDialog("", "", program, True, False, False, True)
+            CheckAnswers()
+            Assert.Equal(RS232.BaudRateValue.Baud_1200, rs232.COMBaudRate)
+        End Using
+        Using rs232 As New RS232()
+            rs232.InitializeOnlySettings(program, "Diff15")
+            Assert.Equal(RS232.BaudRateValue.Baud_9600, rs232.COMBaudRate)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACallWhileAFormIsHeldShowsAFreshOne()
+        Using rs232 As RS232 = Devices.Connect("COM3,9600,1,Diff15", 3)
+            ' The form an earlier call still holds, as when a handler calls while the dialog is open.
+            Dim held As New RS232Settings()
+            GetType(RS232).GetField("RS232Settings1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(rs232, held)
+            Dim fresh As Form = Nothing
+            WhenShown(Function(f) TypeOf f Is RS232Settings,
+                      Sub(dialog)
+                          fresh = dialog
+                          Find(Of Button)(dialog, "btnCancel").PerformClick()
+                      End Sub)
+            rs232.SettingsShowDialog("", "", Devices.NewProgramName(), True, False, False, True)
+            CheckAnswers()
+            Assert.True(held.IsDisposed)
+            Assert.NotNull(fresh)
         End Using
     End Sub
 
