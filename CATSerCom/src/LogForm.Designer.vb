@@ -33,7 +33,7 @@ Inherits System.Windows.Forms.Form
     Friend WithEvents SeperatorToolBarButton1 As System.Windows.Forms.ToolBarButton
     Protected WithEvents txtLog As SearchableControls.SearchableRichTextBox
     Friend WithEvents MenuSaveAllAs As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuNem As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuNew As System.Windows.Forms.MenuItem
     Protected WithEvents MenuHistoryDepth As System.Windows.Forms.MenuItem
     Friend WithEvents mnuOptionsSeperator1 As System.Windows.Forms.MenuItem
     Friend WithEvents mnuOptionsTimeFormats As System.Windows.Forms.MenuItem
@@ -65,7 +65,7 @@ Inherits System.Windows.Forms.Form
         Me.StartStopButton = New System.Windows.Forms.Button()
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
         Me.MenuItem1 = New System.Windows.Forms.MenuItem()
-        Me.MenuNem = New System.Windows.Forms.MenuItem()
+        Me.MenuNew = New System.Windows.Forms.MenuItem()
         Me.MenuSaveAllAs = New System.Windows.Forms.MenuItem()
         Me.MenuItem5 = New System.Windows.Forms.MenuItem()
         Me.mnuFilePrint = New System.Windows.Forms.MenuItem()
@@ -151,15 +151,15 @@ Inherits System.Windows.Forms.Form
         'MenuItem1
         '
         Me.MenuItem1.Index = 0
-        Me.MenuItem1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuNem, Me.MenuSaveAllAs, Me.MenuItem5, Me.mnuFilePrint, Me.mnuFilePrintPreview, Me.mnuFilePageSetup, Me.MenuItem13, Me.MenuClose})
+        Me.MenuItem1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuNew, Me.MenuSaveAllAs, Me.MenuItem5, Me.mnuFilePrint, Me.mnuFilePrintPreview, Me.mnuFilePageSetup, Me.MenuItem13, Me.MenuClose})
         Me.MenuItem1.Shortcut = System.Windows.Forms.Shortcut.CtrlF
         Me.MenuItem1.Text = "File"
         '
-        'MenuNem
+        'MenuNew
         '
-        Me.MenuNem.Index = 0
-        Me.MenuNem.Shortcut = System.Windows.Forms.Shortcut.CtrlN
-        Me.MenuNem.Text = "New"
+        Me.MenuNew.Index = 0
+        Me.MenuNew.Shortcut = System.Windows.Forms.Shortcut.CtrlN
+        Me.MenuNew.Text = "New"
         '
         'MenuSaveAllAs
         '

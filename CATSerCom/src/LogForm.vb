@@ -476,7 +476,7 @@ Public Partial Class LogForm
         End Select
     End Sub
 
-    Private Sub MenuOptionsLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuNem.Click
+    Private Sub MenuNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuNew.Click
         If IsLogging Then
             ' ShowSaveFileDialog stops logging first if the user agrees. Clicking MenuLog again
             ' then restarts it with the new file.

@@ -48,7 +48,7 @@ Public Class Step5
         _DataActualCollect.RecordTime.ToShortTimeString)
     End Sub
 
-    Private Sub Step3_NextStepChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.NextStepChanged
+    Private Sub Step5_NextStepChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.NextStepChanged
     End Sub
 
     Private Function ReadDataActual() As CAT.Diff15.CounterDiff15Develop.ButtonDataActualCollection
