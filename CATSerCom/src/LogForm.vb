@@ -218,9 +218,8 @@ Public Partial Class LogForm
         ' Show the Message dialog in its own thread, but not
         ' repeatedly without delay.
         If Not WriteDataToDiskErrorMessageShown Then
-            ' Ticks are 100 ns, so 10,000,000 ticks are one second. The time stored below is the
-            ' start plus 600,000,000 ticks, i.e. one minute. The Shown flag also blocks a second
-            ' box while the first is open.
+            ' The time stored below is the start plus one minute. The Shown flag also blocks a
+            ' second box while the first is open.
             If WriteDataToDiskErrorMessageTime < DateTime.Now.Ticks Then
                 WriteDataToDiskErrorMessageShown = True
                 writeDataToDiskErrorMessageThread = New Thread(AddressOf WriteDataToDiskErrorMessageInvoke)
@@ -228,7 +227,7 @@ Public Partial Class LogForm
                 writeDataToDiskErrorMessageThread.Name = "writeDataToDiskErrorMessageThread"
                 writeDataToDiskErrorMessageThread.Start()
                 ' Avoid starting a new thread before 60 sec has passed after starting
-                WriteDataToDiskErrorMessageTime = DateTime.Now.Ticks + 10000000L * 60
+                WriteDataToDiskErrorMessageTime = DateTime.Now.Ticks + TimeSpan.TicksPerMinute
             End If
         End If
     End Sub

@@ -1703,7 +1703,7 @@ Public Class RS232
             If value Then
                 RS232BaseNew.ReadTimeout = 1
             Else
-                RS232BaseNew.ReadTimeout = 10000
+                RS232BaseNew.ReadTimeout = RS232Base.DefaultReadTimeout
             End If
             _break = value
         End Set
@@ -1723,7 +1723,7 @@ Public Class RS232
             End While
             If Not Break Then Thread.Sleep(remaining)
         Else
-            Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * 10000L
+            Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * TimeSpan.TicksPerMillisecond
             System.Windows.Forms.Application.DoEvents()
             Thread.Sleep(1)
             While DateTime.Now.Ticks < finalTicks AndAlso Not Break
@@ -1753,8 +1753,7 @@ Public Class RS232
             System.Windows.Forms.Application.DoEvents()
             Thread.Sleep(1)
         Else
-            ' One millisecond is 10000 DateTime ticks.
-            Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * 10000L
+            Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * TimeSpan.TicksPerMillisecond
             System.Windows.Forms.Application.DoEvents()
             While DateTime.Now.Ticks < finalTicks AndAlso Not Break
                 Thread.Sleep(10)
@@ -1767,7 +1766,7 @@ Public Class RS232
     ''' Ignores Break entirely.
     ''' </summary>
     Public Shared Sub DelayUnbreakable(ByVal milliseconds As Integer, ByVal runDoEvents As Boolean)
-        Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * 10000L
+        Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * TimeSpan.TicksPerMillisecond
         If Not runDoEvents Then
             Dim remaining As Integer = milliseconds
             While remaining > 100
@@ -1786,7 +1785,7 @@ Public Class RS232
     End Sub
 
     Public Sub DelayUnbreakable(ByVal milliseconds As Integer)
-        Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * 10000L
+        Dim finalTicks As Long = DateTime.Now.Ticks + milliseconds * TimeSpan.TicksPerMillisecond
         If _ExternalForm Is Nothing OrElse _ExternalForm.InvokeRequired Then
             Dim remaining As Integer = milliseconds
             While remaining > 100 AndAlso Not Break

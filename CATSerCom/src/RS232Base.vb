@@ -85,7 +85,7 @@ Class RS232Base
 
     ' Set the communication timeout to 10 seconds --> if we have no answer,
     ' then we must wait until the timeout is done
-    ReadTimeout = 10000
+    ReadTimeout = RS232Base.DefaultReadTimeout
 
     ' Same for write timeout if the line is in use
     WriteTimeout = RS232Base.DefaultWriteTimeout

@@ -9,21 +9,21 @@ Public Class RS232XmlHelperClass
   ''' </summary>
   Public XmlFilePathName As String = "RS232Settings.xml"
 
-  Private _ComPort As Integer = 1
+  Private _ComPort As Integer = Defaults.ComPort
   Public COMBaudRate As RS232.BaudRateValue = RS232.BaudRateValue.Baud_1200
 
-  Public SlaveAddress As Integer = 0
+  Public SlaveAddress As Integer = Defaults.SlaveAddress
   Public DeviceWithInternalRS485Communication As Boolean = False
-  Public AuxSlaveAddress As Integer = 1
+  Public AuxSlaveAddress As Integer = Defaults.AuxSlaveAddress
   Public AuxBaudRate As RS232.BaudRateValue = RS232.BaudRateValue.Baud_1200
 
   Public CmdTunnelingToAUX As Boolean = False
-  Public EchoTimeOut As Integer = 3000
-  Public TimeOutFirstAnswer As Integer = 2000
-  Public TimeOutNextAnswer As Integer = 3000
-  Public NumberOfDevices As Integer = 1
+  Public EchoTimeOut As Integer = Defaults.EchoTimeOut
+  Public TimeOutFirstAnswer As Integer = Defaults.TimeOutFirstAnswer
+  Public TimeOutNextAnswer As Integer = Defaults.TimeOutNextAnswer
+  Public NumberOfDevices As Integer = Defaults.NumberOfDevices
   Public UniqueSlaveAddressMode As Boolean = False
-  Public HistoryDepthOfDataCommunication As Integer = 2000
+  Public HistoryDepthOfDataCommunication As Integer = Defaults.HistoryDepthOfDataCommunication
 
   Public DeviceNameShort As String = ""
   Private _DeviceName As String = "SerCom - Unknown device name"
