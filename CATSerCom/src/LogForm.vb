@@ -585,13 +585,13 @@ Public Partial Class LogForm
 
         ' Mid is 1-based, hence +1. Measuring with the same size and format as the draw below
         ' makes iChars match what was drawn.
-        e.Graphics.MeasureString(Mid(txtDocument.ToString, m_intCurrentChar + 1), printFont, New SizeF(tWidth, tHeight), sf, iChars, iLines)
-        e.Graphics.DrawString(Mid(txtDocument.ToString, m_intCurrentChar + 1), printFont, Brushes.Black, layoutRectangle, sf)
+        e.Graphics.MeasureString(Mid(txtDocument, m_intCurrentChar + 1), printFont, New SizeF(tWidth, tHeight), sf, iChars, iLines)
+        e.Graphics.DrawString(Mid(txtDocument, m_intCurrentChar + 1), printFont, Brushes.Black, layoutRectangle, sf)
 
         m_intCurrentChar += iChars
 
         'More pages to print?
-        If m_intCurrentChar < txtDocument.ToString.Length Then
+        If m_intCurrentChar < txtDocument.Length Then
             e.HasMorePages = True
         Else
             e.HasMorePages = False

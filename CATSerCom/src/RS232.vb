@@ -968,7 +968,7 @@ Public Class RS232
         End While
         If aux = vbCr Then
             inputAux.Remove(inputAux.Length - 1, 1)
-            Return CStr(inputAux.ToString())
+            Return inputAux.ToString()
         Else
             Return Nothing
         End If
@@ -1117,7 +1117,7 @@ Public Class RS232
                 Delay(50)
                 answer = queueStd.Dequeue().ToString()
                 If answer.Contains(",OK,") Then
-                    foundSlaveAdr = CInt(answer.Split(","c)(0).ToString())
+                    foundSlaveAdr = CInt(answer.Split(","c)(0))
                     If slaveAddresses(foundCount) <> slaveAdr Then
                         slaveAddresses(foundCount) = foundSlaveAdr
                         foundCount += 1
@@ -1130,7 +1130,7 @@ Public Class RS232
             answer = queueStd.Dequeue().ToString()
             Delay(100)
             If answer.Contains(",OK,") Then
-                foundSlaveAdr = CInt(answer.Split(","c)(0).ToString())
+                foundSlaveAdr = CInt(answer.Split(","c)(0))
                 If slaveAddresses(foundCount) <> slaveAdr Then
                     slaveAddresses(foundCount) = foundSlaveAdr
                     foundCount += 1

@@ -131,8 +131,7 @@ Class RS232Base
   ''' </summary>
   Protected Sub OnRxLine(ByVal s As String)
     ' This thread should process all of the incoming lines of text to the GUI.
-    Dim value As String = s
-    RaiseEvent OnCommLine(value)
+    RaiseEvent OnCommLine(s)
   End Sub
 
   Protected Sub OnRxChar(ByVal ch As Byte)

@@ -27,10 +27,9 @@ Friend Class RS232TimeOutSettings
         Next iCnt
         NumberOfDevicesComboBox.EndUpdate()
 
-        Dim iNumberOfDevices As Integer = RS232Instanz.NumberOfDevices
         ' The list holds 1 to 255 at indexes 0 to 254, so a device count outside that range makes
         ' this assignment throw.
-        NumberOfDevicesComboBox.SelectedIndex = iNumberOfDevices - 1 'Starts with zero!
+        NumberOfDevicesComboBox.SelectedIndex = RS232Instanz.NumberOfDevices - 1 'Starts with zero!
     End Sub
 
     Private Sub SaveButton_Click(sender As Object, e As EventArgs) Handles SaveButton.Click

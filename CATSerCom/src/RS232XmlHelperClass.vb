@@ -35,7 +35,7 @@ Public Class RS232XmlHelperClass
       Return _ComPort
     End Get
     Set(ByVal Value As Integer)
-      _ComPort = CInt(Value)
+      _ComPort = Value
     End Set
   End Property
 
@@ -44,7 +44,7 @@ Public Class RS232XmlHelperClass
       Return _DeviceName
     End Get
     Set(ByVal Value As String)
-      _DeviceName = CStr(Value)
+      _DeviceName = Value
     End Set
   End Property
 End Class
