@@ -39,11 +39,8 @@ Public Class Defaults
     Public Const SendRS232CommandAgainAfterIncorrectAnswer As Boolean = True
 
     Public Const SaveSettingsAsXML As Boolean = True
-    ''' <summary>
-    ''' Joined constants still form a constant: "RS232Settings.xml".
-    ''' </summary>
-    Public Const RS232SettingsXMLFileName As String = "RS232Settings." & "xml"
-    Public Const DataSettingsXmlFileName As String = "RS232DataSettings." & "xml"
+    Public Const RS232SettingsXMLFileName As String = "RS232Settings.xml"
+    Public Const DataSettingsXmlFileName As String = "RS232DataSettings.xml"
 
 #End Region 'Default values
 
